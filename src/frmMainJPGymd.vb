@@ -44,7 +44,7 @@ Public Class frmMainJPGymd
         mbolEvents = True
 
         Dim files() As String = e.Data.GetData(DataFormats.FileDrop)
-        Dim strPath As System.IO.FileAttributes = System.IO.File.GetAttributes("C:\")
+        Dim strPath As System.IO.FileAttributes = System.IO.File.GetAttributes(Application.StartupPath)
         Dim strMessage As String = ""
 
         Dim bolFolderChk As Boolean = False
@@ -93,7 +93,7 @@ Public Class frmMainJPGymd
 
 
         Dim files() As String = e.Data.GetData(DataFormats.FileDrop)
-        Dim strPath As System.IO.FileAttributes = System.IO.File.GetAttributes("C:\")
+        Dim strPath As System.IO.FileAttributes = System.IO.File.GetAttributes(Application.StartupPath)
         Dim strMessage As String = ""
 
         Dim bolFolderChk As Boolean = False
