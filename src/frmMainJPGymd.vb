@@ -44,7 +44,7 @@ Public Class frmMainJPGymd
         mbolEvents = True
 
         Dim files() As String = e.Data.GetData(DataFormats.FileDrop)
-        Dim strPath As System.IO.FileAttributes = System.IO.File.GetAttributes(Application.StartupPath)
+        Dim attrDropped As System.IO.FileAttributes
         Dim strMessage As String = ""
 
         Dim bolFolderChk As Boolean = False
@@ -58,9 +58,9 @@ Public Class frmMainJPGymd
             strMessage = "複数フォルダは追加できません."
             MessageBox.Show(Me, strMessage, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Else
-            strPath = System.IO.File.GetAttributes(files(0))
+            attrDropped = System.IO.File.GetAttributes(files(0))
             ' Directory is tested as a bit, since the attributes can hold other flags too.
-            If (strPath And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
+            If (attrDropped And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
                 bolFolderChk = True
                 txtFolderIn.Text = files(0)
             Else
@@ -93,7 +93,7 @@ Public Class frmMainJPGymd
 
 
         Dim files() As String = e.Data.GetData(DataFormats.FileDrop)
-        Dim strPath As System.IO.FileAttributes = System.IO.File.GetAttributes(Application.StartupPath)
+        Dim attrDropped As System.IO.FileAttributes
         Dim strMessage As String = ""
 
         Dim bolFolderChk As Boolean = False
@@ -107,8 +107,8 @@ Public Class frmMainJPGymd
             strMessage = "複数フォルダは追加できません."
             MessageBox.Show(Me, strMessage, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Else
-            strPath = System.IO.File.GetAttributes(files(0))
-            If (strPath And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
+            attrDropped = System.IO.File.GetAttributes(files(0))
+            If (attrDropped And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
                 bolFolderChk = True
                 txtFolderOut.Text = files(0)
             Else
