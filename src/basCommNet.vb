@@ -124,18 +124,6 @@ Module basCommNet
     End Function
 
     ''' <summary>
-    '''  文字列→数値（数値でなければ0）
-    ''' </summary>
-    Public Function pIn2Number(ByVal strIn As String) As Double
-        pIn2Number = 0
-        Try
-            pIn2Number = Val(strIn)
-        Catch ex As System.Exception
-            ' error無視
-        End Try
-    End Function
-
-    ''' <summary>
     '''  バージョン取得
     ''' </summary>
     Public Function pGetAppVersion(ByVal bolOption As Boolean) As String

@@ -47,10 +47,6 @@ Public Class frmMainJPGymd
         Dim attrDropped As System.IO.FileAttributes
         Dim strMessage As String = ""
 
-        Dim bolFolderChk As Boolean = False
-        Dim strErr As String = ""
-        Dim strFolderIn As String = ""
-
         pShowMessageLabel(Me, lblMessage, True, "フォルダの追加中です...", 3)
 
         ' Only a single dropped item is accepted, and it must be a folder.
@@ -61,10 +57,8 @@ Public Class frmMainJPGymd
             attrDropped = System.IO.File.GetAttributes(files(0))
             ' Directory is tested as a bit, since the attributes can hold other flags too.
             If (attrDropped And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
-                bolFolderChk = True
                 txtFolderIn.Text = files(0)
             Else
-                bolFolderChk = False
                 strMessage = "ファイルは追加できません."
                 MessageBox.Show(Me, strMessage, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
@@ -96,10 +90,6 @@ Public Class frmMainJPGymd
         Dim attrDropped As System.IO.FileAttributes
         Dim strMessage As String = ""
 
-        Dim bolFolderChk As Boolean = False
-        Dim strErr As String = ""
-        Dim strFolderIn As String = ""
-
 
         pShowMessageLabel(Me, lblMessage, True, "フォルダの追加中です...", 3)
 
@@ -109,10 +99,8 @@ Public Class frmMainJPGymd
         Else
             attrDropped = System.IO.File.GetAttributes(files(0))
             If (attrDropped And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
-                bolFolderChk = True
                 txtFolderOut.Text = files(0)
             Else
-                bolFolderChk = False
                 strMessage = "ファイルは追加できません."
                 MessageBox.Show(Me, strMessage, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
@@ -330,11 +318,8 @@ PROC_EXIT:
         Dim strFile As String = ""
         Dim strLine As String = ""
         Dim iPointInStr As Integer = 0
-        Dim dblRetVal As Double = 0.0
         Dim strGetHead As String = ""
         Dim strVal As String = ""
-        Dim R As Double = 0.0
-        Dim i As Boolean = False
 
         pathEtc = pGetPath2GalratecAppSettingExeRoute()
         ' The settings file name is the executable name, an underscore, the form name and ".ini".
@@ -364,14 +349,6 @@ PROC_EXIT:
                             ' and value "C:\Photos", so the drive colon survives.
                             strGetHead = Mid(strLine, 1, iPointInStr)
                             strVal = Mid(strLine, iPointInStr + 1)
-                            If UCase(strVal) = "TRUE" Then
-                                i = True
-                            Else
-                                i = False
-                            End If
-
-                            R = pIn2Number(strVal)
-
                             ' The header lines written on save either have no colon or have an
                             ' unknown head, so they fall through here and are ignored.
                             Select Case strGetHead
@@ -439,7 +416,6 @@ PROC_EXIT:
 
 
         Dim infJPGAnchor As pinfJPG = Nothing
-        Dim infJPGCheck As pinfJPG = Nothing
 
 
         Dim intNumofPicture As Long = 0
