@@ -170,12 +170,12 @@ Module basCommNet
     ''' <summary>
     '''  フォームの共通設定の取得/保存（bolPosition：位置 Left, Top）
     ''' </summary>
-    Public Sub pGetSaveFormSetting(ByVal bolGet As eGetSave, ByVal frm As Form, ByVal bolOption1 As Boolean, ByVal bolOption2 As Boolean, ByVal bolPosition As Boolean,
+    Public Sub pGetSaveFormSetting(ByVal eGetOrSave As eGetSave, ByVal frm As Form, ByVal bolOption1 As Boolean, ByVal bolOption2 As Boolean, ByVal bolPosition As Boolean,
                                    ByVal bolOption4 As Boolean, ByVal bolOption5 As Boolean, ByVal bolOption6 As Boolean, ByVal bolOption7 As Boolean)
         Dim strApp As String = pGetApp2RouteExecuteName()
 
         If Not bolPosition Then Exit Sub
-        If bolGet = eGetSave.eGet Then
+        If eGetOrSave = eGetSave.eGet Then
             frm.Left = CInt(GetSetting(strApp, frm.Name, "Left", frm.Left.ToString))
             frm.Top = CInt(GetSetting(strApp, frm.Name, "Top", frm.Top.ToString))
         Else

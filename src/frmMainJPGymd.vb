@@ -312,7 +312,7 @@ PROC_EXIT:
 
     End Function
 
-    Private Sub GetSaveFormSetting(ByVal bolGet As eGetSave)
+    Private Sub GetSaveFormSetting(ByVal eGetOrSave As eGetSave)
 
         Dim pathEtc As String = ""
         Dim strFile As String = ""
@@ -325,7 +325,7 @@ PROC_EXIT:
         ' The settings file name is the executable name, an underscore, the form name and ".ini".
         strFile = pAdd_PathFile(pathEtc, pGetApp2RouteExecuteName() & "_" & Me.Name & ".ini")
 
-        If bolGet = eGetSave.eGet Then
+        If eGetOrSave = eGetSave.eGet Then
             If Not IO.File.Exists(strFile) Then GoTo PROC_EXIT
             ' Shift-JIS is used for both reading and writing, so paths with Japanese characters
             ' round-trip between runs.
